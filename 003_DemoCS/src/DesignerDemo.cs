@@ -3,6 +3,7 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Greatis.FormDesigner;
+using Timer;
 using System.ComponentModel.Design;
 
 namespace DemoCS
