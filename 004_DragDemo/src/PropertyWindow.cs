@@ -32,7 +32,7 @@ namespace DragDemo
 		
 		private void SelectedObjectsChanged(object sender, EventArgs e)
 		{
-			if(propertyGrid1.SelectedObjects.Length == 0)
+			if(propertyGrid1.SelectedObjects.Length == 0 && designer.DesignedForm != null)
 			{
 				propertyGrid1.SelectedObject = designer.DesignedForm;
 			}
