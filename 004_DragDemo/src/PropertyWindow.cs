@@ -94,7 +94,8 @@ namespace DragDemo
 				object[] selectedObjects = new object[ss.SelectionCount];
 				ss.GetSelectedComponents().CopyTo(selectedObjects, 0);
 				propertyGrid1.SelectedObjects = selectedObjects;
-				((Control)selectedObjects[0]).Focus();
+				if(selectedObjects[0] is Control)
+					((Control)selectedObjects[0]).Focus();
 			}
 		}
 
