@@ -464,7 +464,7 @@ Public Class DesignerDemo
     ''' <summary>
     ''' Delete removes the selection, Shift+Insert pastes and Ctrl+Insert copies.
     ''' </summary>
-    Private Sub Designer1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Designer1.KeyDown
+    Private Sub Designer1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyCode = Keys.Delete Then Designer1.DeleteSelected()
         If e.Shift And (e.KeyCode = Keys.Insert) Then Designer1.PasteControlsFromClipboard()
         If e.Control And (e.KeyCode = Keys.Insert) Then Designer1.CopyControlsToClipboard()
