@@ -370,8 +370,20 @@ namespace Greatis.FormDesigner
 				else if (!next.Contains(component))
 					next.Add(component);
 			}
-			if (next.Count == selected.Count && next.TrueForAll(selected.Contains))
-				return;
+			if (next.Count != selected.Count || !next.TrueForAll(selected.Contains))
+				Select(next);
+		}
+
+		/// <summary>
+		/// Selects nothing and says so, also when nothing was selected: a design starts.
+		/// </summary>
+		internal void Reset()
+		{
+			Select(new List<object>());
+		}
+
+		private void Select(List<object> next)
+		{
 			if (SelectionChanging != null)
 				SelectionChanging(this, EventArgs.Empty);
 			selected = next;

@@ -16,7 +16,7 @@ namespace Greatis.FormDesigner
 	/// While designing, a message filter takes the mouse and key input meant for the designed
 	/// controls: clicks select, drags move and resize on the grid, a right click shows the verbs,
 	/// keys go to Designer.KeyDown. Selected controls get a frame with grab handles; non-visual
-	/// components sit in a tray at the bottom of the designed form.
+	/// components sit in a tray at the top of the designed form.
 	/// </summary>
 	internal class Surface : IMessageFilter
 	{
@@ -56,7 +56,7 @@ namespace Greatis.FormDesigner
 				return;
 			running = true;
 			Application.AddMessageFilter(this);
-			Refresh();
+			host.Selection.Reset();
 		}
 
 		public void Stop()
@@ -330,7 +330,7 @@ namespace Greatis.FormDesigner
 			if (tray == null)
 			{
 				tray = new FlowLayoutPanel();
-				tray.Dock = DockStyle.Bottom;
+				tray.Dock = DockStyle.Top;
 				tray.Height = 30;
 				tray.BackColor = SystemColors.ControlLight;
 			}
