@@ -334,20 +334,24 @@ namespace Greatis.FormDesigner
 				tray.Height = 30;
 				tray.BackColor = SystemColors.ControlLight;
 			}
-			while (tray.Controls.Count > 0)
-				tray.Controls[0].Dispose();
-			foreach (IComponent item in items)
+			while (tray.Controls.Count > items.Count)
+				tray.Controls[items.Count].Dispose();
+			for (int i = 0; i < items.Count; i++)
 			{
-				Label label = new Label();
-				label.AutoSize = true;
-				label.BorderStyle = BorderStyle.FixedSingle;
-				label.Margin = new Padding(4);
-				label.Text = item.Site.Name;
-				label.Tag = item;
-				bool selected = host.Selection.GetComponentSelected(item);
-				label.BackColor = selected ? SystemColors.Highlight : SystemColors.Window;
-				label.ForeColor = selected ? SystemColors.HighlightText : SystemColors.WindowText;
-				tray.Controls.Add(label);
+				if (i == tray.Controls.Count)
+				{
+					Label label = new Label();
+					label.AutoSize = true;
+					label.BorderStyle = BorderStyle.FixedSingle;
+					label.Margin = new Padding(4);
+					tray.Controls.Add(label);
+				}
+				Control item = tray.Controls[i];
+				item.Text = items[i].Site.Name;
+				item.Tag = items[i];
+				bool selected = host.Selection.GetComponentSelected(items[i]);
+				item.BackColor = selected ? SystemColors.Highlight : SystemColors.Window;
+				item.ForeColor = selected ? SystemColors.HighlightText : SystemColors.WindowText;
 			}
 			if (tray.Parent != root)
 			{

@@ -1,7 +1,11 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using System.Diagnostics;
+using System.Drawing;
 using System.Reflection;
 using System.Windows.Forms;
+using Greatis.FormDesigner;
 using Xunit;
 
 // The programs' forms share one message loop; their tests run one at a time.
@@ -32,6 +36,102 @@ namespace ProgramsTests
 		public static void Click(object form, string handler)
 		{
 			Call(form, handler, form, EventArgs.Empty);
+		}
+
+		public const int MouseMove = 0x200, LeftDown = 0x201, LeftUp = 0x202, RightUp = 0x205, KeyDown = 0x100;
+
+		/// <summary>
+		/// Hands the designer's input filter a message for the control, with the mouse at this
+		/// point of it, as the message loop does for a user's input.
+		/// </summary>
+		public static void Send(Designer designer, int msg, Control control, Point at, Keys key = Keys.None)
+		{
+			Cursor.Position = control.PointToScreen(at);
+			Message m = Message.Create(control.Handle, msg, (IntPtr)(int)key, IntPtr.Zero);
+			Field<IMessageFilter>(designer, "surface").PreFilterMessage(ref m);
+		}
+
+		public static void LeftClick(Designer designer, Control control, Point at)
+		{
+			Send(designer, LeftDown, control, at);
+			Send(designer, LeftUp, control, at);
+		}
+
+		public static void Drag(Designer designer, Control control, Point from, Point to)
+		{
+			Send(designer, LeftDown, control, from);
+			Send(designer, MouseMove, control, to);
+			Send(designer, LeftUp, control, to);
+		}
+
+		/// <summary>
+		/// The grab handle (0 top left to 7 left, clockwise) of a selected control.
+		/// </summary>
+		public static Control Handle(Control selected, int index)
+		{
+			foreach (Control c in selected.Parent.Controls)
+			{
+				if (c.GetType().Name == "Grip" && Field<Control>(c, "Target") == selected && Field<int>(c, "Index") == index)
+					return c;
+			}
+			return null;
+		}
+
+		static System.Windows.Forms.Timer answering;
+
+		/// <summary>
+		/// Answers the dialogs that the code under test opens next, in order: a DialogResult
+		/// presses that button of a message box, a string types that path into a file dialog and
+		/// presses its Save or Open button; dialogs left unanswered by an earlier call are no longer
+		/// answered. Gives back the captions of the message boxes answered.
+		/// </summary>
+		public static List<string> Answer(params object[] answers)
+		{
+			List<string> captions = new List<string>();
+			Queue<object> queue = new Queue<object>(answers);
+			if (answering != null)
+				answering.Stop();
+			System.Windows.Forms.Timer timer = answering = new System.Windows.Forms.Timer();
+			timer.Interval = 50;
+			timer.Tick += delegate
+			{
+				foreach (Form form in new List<Form>(Application.OpenForms.Cast<Form>()))
+				{
+					if (queue.Count > 0 && form.GetType().Name == "MessageBoxForm" && queue.Peek() is DialogResult)
+					{
+						captions.Add(form.Text);
+						form.DialogResult = (DialogResult)queue.Dequeue();
+					}
+					else if (queue.Count > 0 && form.GetType().Name == "DialogForm" && queue.Peek() is string && form.Visible)
+					{
+						ComboBox name = form.Controls.OfType<ComboBox>().First(c => c.GetType() == typeof(ComboBox) && c.DropDownStyle == ComboBoxStyle.DropDown);
+						name.Text = (string)queue.Dequeue();
+						form.Controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "Save" || b.Text.Replace("&", "") == "Open").PerformClick();
+					}
+				}
+				if (queue.Count == 0)
+					timer.Stop();
+			};
+			timer.Start();
+			return captions;
+		}
+
+		/// <summary>
+		/// Runs the test in a new empty working folder.
+		/// </summary>
+		public static void InTempFolder(Action test)
+		{
+			string before = Environment.CurrentDirectory;
+			Environment.CurrentDirectory = System.IO.Directory.CreateDirectory(
+				System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString())).FullName;
+			try
+			{
+				test();
+			}
+			finally
+			{
+				Environment.CurrentDirectory = before;
+			}
 		}
 
 		/// <summary>
