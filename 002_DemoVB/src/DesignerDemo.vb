@@ -257,6 +257,9 @@ Public Class DesignerDemo
         openFileDialog1.FilterIndex = 1
         openFileDialog1.RestoreDirectory = True
         If openFileDialog1.ShowDialog() = DialogResult.OK Then
+            If Designer1.DesignedForm Is Nothing Then
+                NewDesignedForm()
+            End If
             ' The old form is replaced only when design mode is off. While designing, the file
             ' loads into the form already under design.
             If Not Designer1.DesignedForm Is Nothing And Not Designer1.Active Then
