@@ -407,8 +407,8 @@ namespace Greatis.FormDesigner
 						case AlignType.Right: location.X = primary.Right - control.Width; break;
 						case AlignType.Top: location.Y = primary.Top; break;
 						case AlignType.Bottom: location.Y = primary.Bottom - control.Height; break;
-						case AlignType.CenterHorizontal: location.X = primary.Left + (primary.Width - control.Width) / 2; break;
-						case AlignType.CenterVertical: location.Y = primary.Top + (primary.Height - control.Height) / 2; break;
+						case AlignType.CenterHorizontal: location.X = primary.Left + primary.Width / 2 - control.Width / 2; break;
+						case AlignType.CenterVertical: location.Y = primary.Top + primary.Height / 2 - control.Height / 2; break;
 					}
 					SetProperty(control, "Location", location);
 				}
