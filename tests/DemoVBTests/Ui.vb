@@ -1,5 +1,9 @@
+Imports System.Collections.Generic
 Imports System.Diagnostics
+Imports System.Drawing
+Imports System.Linq
 Imports System.Reflection
+Imports Greatis.FormDesigner
 
 ' The program's forms share one message loop; its tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -8,7 +12,7 @@ Imports System.Reflection
 ''' Reaches the program's own private fields and handlers, and pumps its messages.
 ''' </summary>
 Module Ui
-    Private Const Any As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+    Private Const Any As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.FlattenHierarchy
 
     Public Function Field(Of T)(ByVal target As Object, ByVal name As String) As T
         Dim info As FieldInfo = target.GetType().GetField(name, Any)
@@ -26,6 +30,67 @@ Module Ui
     Public Sub Click(ByVal form As Object, ByVal handler As String)
         CallMethod(form, handler, form, EventArgs.Empty)
     End Sub
+
+    Public Const MouseMove As Integer = &H200, LeftDown As Integer = &H201, LeftUp As Integer = &H202, KeyDown As Integer = &H100
+
+    ''' <summary>
+    ''' Hands the designer's input filter a message for the control, with the mouse at this
+    ''' point of it, as the message loop does for a user's input.
+    ''' </summary>
+    Public Sub Send(ByVal designer As Designer, ByVal msg As Integer, ByVal control As Control, ByVal at As Point, Optional ByVal key As Keys = Keys.None)
+        Cursor.Position = control.PointToScreen(at)
+        Dim m As Message = Message.Create(control.Handle, msg, New IntPtr(key), IntPtr.Zero)
+        Field(Of IMessageFilter)(designer, "surface").PreFilterMessage(m)
+    End Sub
+
+    Public Sub LeftClick(ByVal designer As Designer, ByVal control As Control, ByVal at As Point)
+        Send(designer, LeftDown, control, at)
+        Send(designer, LeftUp, control, at)
+    End Sub
+
+    Public Sub Drag(ByVal designer As Designer, ByVal control As Control, ByVal from As Point, ByVal [to] As Point)
+        Send(designer, LeftDown, control, from)
+        Send(designer, MouseMove, control, [to])
+        Send(designer, LeftUp, control, [to])
+    End Sub
+
+    ''' <summary>
+    ''' The grab handle (0 top left to 7 left, clockwise) of a selected control.
+    ''' </summary>
+    Public Function GrabHandle(ByVal selected As Control, ByVal index As Integer) As Control
+        Return selected.Parent.Controls.Cast(Of Control)().First(Function(c) c.GetType().Name = "Grip" AndAlso Field(Of Control)(c, "Target") Is selected AndAlso Field(Of Integer)(c, "Index") = index)
+    End Function
+
+    Private answering As Timer
+
+    ''' <summary>
+    ''' Answers the dialogs that the code under test opens next, in order: a DialogResult
+    ''' presses that button of a message box, a string types that path into a file dialog and
+    ''' presses its Save or Open button; dialogs left unanswered by an earlier call are no longer
+    ''' answered. Gives back the captions of the message boxes answered.
+    ''' </summary>
+    Public Function Answer(ByVal ParamArray answers As Object()) As List(Of String)
+        Dim captions As New List(Of String)
+        Dim queue As New Queue(Of Object)(answers)
+        If answering IsNot Nothing Then answering.Stop()
+        Dim timer As New Timer
+        answering = timer
+        timer.Interval = 50
+        AddHandler timer.Tick, Sub()
+                                   For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If queue.Count > 0 AndAlso form.GetType().Name = "MessageBoxForm" AndAlso TypeOf queue.Peek() Is DialogResult Then
+                                           captions.Add(form.Text)
+                                           form.DialogResult = CType(queue.Dequeue(), DialogResult)
+                                       ElseIf queue.Count > 0 AndAlso form.GetType().Name = "DialogForm" AndAlso TypeOf queue.Peek() Is String AndAlso form.Visible Then
+                                           form.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = CStr(queue.Dequeue())
+                                           form.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save" OrElse b.Text.Replace("&", "") = "Open").PerformClick()
+                                       End If
+                                   Next
+                                   If queue.Count = 0 Then timer.Stop()
+                               End Sub
+        timer.Start()
+        Return captions
+    End Function
 
     ''' <summary>
     ''' Pumps messages until the condition holds or the time is up; returns the condition.
