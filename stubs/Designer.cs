@@ -218,14 +218,22 @@ namespace Greatis.FormDesigner
 			Load(delegate(XmlDocument document) { document.Load(reader); });
 		}
 
+		/// <summary>
+		/// Writes the layout as an XML file of its own, with its declaration, in UTF-8.
+		/// </summary>
 		public void SaveToFile(string fileName)
 		{
-			File.WriteAllText(fileName, LayoutXML);
+			XmlWriterSettings settings = new XmlWriterSettings();
+			settings.Indent = true;
+			using (XmlWriter writer = XmlWriter.Create(fileName, settings))
+			{
+				Store(writer);
+			}
 		}
 
 		public void LoadFromFile(string fileName)
 		{
-			Load(delegate(XmlDocument document) { document.LoadXml(File.ReadAllText(fileName)); });
+			Load(delegate(XmlDocument document) { document.Load(fileName); });
 		}
 
 		private string Snapshot()

@@ -183,7 +183,7 @@ Public Class DesignerDemoTests
         designer.DesignedForm.Dispose()
         Answer(path)
         Click(demo, open)
-        Assert.Contains("<Layout>", File.ReadAllText(path))
+        Assert.Equal(name = ".form", File.ReadAllText(path).StartsWith("<?xml"))
         Return designer.DesignedForm.Controls("button1")
     End Function
 

@@ -220,7 +220,7 @@ namespace ProgramsTests
 			Ui.Answer(path);
 			Ui.Click(demo, "miOpenForm_Click");
 			Assert.True(Ui.Field<ToolBarButton>(demo, "tbDesign").Enabled);
-			Assert.Contains("<Layout>", File.ReadAllText(path));
+			Assert.Equal(name != ".xml", File.ReadAllText(path).StartsWith("<?xml"));
 			return designer.DesignedForm.Controls["button1"];
 		}
 
