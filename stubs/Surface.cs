@@ -17,6 +17,7 @@ namespace Greatis.FormDesigner
 	/// controls: clicks select, drags move and resize on the grid, a right click shows the verbs,
 	/// keys go to Designer.KeyDown. Selected controls get a frame with grab handles; non-visual
 	/// components sit in a tray at the top of the designed form.
+	/// Panels show a dashed outline while designing.
 	/// </summary>
 	internal class Surface : IMessageFilter
 	{
@@ -27,7 +28,7 @@ namespace Greatis.FormDesigner
 		private readonly Designer designer;
 		private readonly DesignerHost host;
 		private readonly Dictionary<Control, Grip[]> frames = new Dictionary<Control, Grip[]>();
-		private readonly List<Control> dropTargets = new List<Control>();
+		private readonly List<Control> hooked = new List<Control>();
 		private FlowLayoutPanel tray;
 		private bool running;
 
@@ -68,43 +69,61 @@ namespace Greatis.FormDesigner
 			host.Selection.SetSelectedComponents(new object[0]);
 			running = false;
 			Refresh();
-			foreach (Control target in dropTargets)
+			foreach (Control target in hooked)
 			{
-				target.AllowDrop = false;
+				if (designer.DropHandlers.Count > 0)
+					target.AllowDrop = false;
 				target.DragEnter -= new DragEventHandler(OnDragOver);
 				target.DragOver -= new DragEventHandler(OnDragOver);
 				target.DragDrop -= new DragEventHandler(OnDragDrop);
+				target.Paint -= new PaintEventHandler(OutlinePanel);
+				target.Invalidate();
 			}
-			dropTargets.Clear();
+			hooked.Clear();
 		}
 
 		/// <summary>
-		/// Brings the tray, the frames and the drop targets in line with the design.
+		/// Brings the tray, the frames and the designed controls' hooks in line with the design:
+		/// panels show a dashed outline, and with drop handlers registered all take drops.
 		/// </summary>
 		public void Refresh()
 		{
 			Control root = designer.DesignedForm;
 			SyncTray(running ? root : null);
 			SyncFrames();
-			if (!running || designer.DropHandlers.Count == 0)
+			if (!running)
 				return;
 			List<Control> targets = new List<Control>();
 			targets.Add(root);
 			foreach (IComponent component in designer.Components())
 			{
-				if (component is Control)
+				if (component is Control && component != root)
 					targets.Add((Control)component);
 			}
 			foreach (Control target in targets)
 			{
-				if (dropTargets.Contains(target))
+				if (hooked.Contains(target))
 					continue;
-				target.AllowDrop = true;
-				target.DragEnter += new DragEventHandler(OnDragOver);
-				target.DragOver += new DragEventHandler(OnDragOver);
-				target.DragDrop += new DragEventHandler(OnDragDrop);
-				dropTargets.Add(target);
+				if (target is Panel && target != root)
+				{
+					target.Paint += new PaintEventHandler(OutlinePanel);
+					target.Invalidate();
+				}
+				if (designer.DropHandlers.Count > 0)
+				{
+					target.AllowDrop = true;
+					target.DragEnter += new DragEventHandler(OnDragOver);
+					target.DragOver += new DragEventHandler(OnDragOver);
+					target.DragDrop += new DragEventHandler(OnDragDrop);
+				}
+				hooked.Add(target);
 			}
+		}
+
+		private void OutlinePanel(object sender, PaintEventArgs e)
+		{
+			Control panel = (Control)sender;
+			ControlPaint.DrawBorder(e.Graphics, panel.ClientRectangle, SystemColors.ControlDark, ButtonBorderStyle.Dashed);
 		}
 
 		#region Input
