@@ -66,27 +66,41 @@ Module Ui
     ''' <summary>
     ''' Answers the dialogs that the code under test opens next, in order: a DialogResult
     ''' presses that button of a message box, a string types that path into a file dialog and
-    ''' presses its Save or Open button; dialogs left unanswered by an earlier call are no longer
-    ''' answered. Gives back the captions of the message boxes answered.
+    ''' presses its Save or Open button, again until the dialog has gone; dialogs left
+    ''' unanswered by an earlier call are no longer answered. Gives back the captions of the
+    ''' message boxes answered.
     ''' </summary>
     Public Function Answer(ByVal ParamArray answers As Object()) As List(Of String)
         Dim captions As New List(Of String)
         Dim queue As New Queue(Of Object)(answers)
+        Dim answered As Form = Nothing
         If answering IsNot Nothing Then answering.Stop()
         Dim timer As New Timer
         answering = timer
         timer.Interval = 50
         AddHandler timer.Tick, Sub()
-                                   For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If queue.Count > 0 AndAlso form.GetType().Name = "MessageBoxForm" AndAlso TypeOf queue.Peek() Is DialogResult Then
-                                           captions.Add(form.Text)
-                                           form.DialogResult = CType(queue.Dequeue(), DialogResult)
-                                       ElseIf queue.Count > 0 AndAlso form.GetType().Name = "DialogForm" AndAlso TypeOf queue.Peek() Is String AndAlso form.Visible Then
-                                           form.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = CStr(queue.Dequeue())
-                                           form.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save" OrElse b.Text.Replace("&", "") = "Open").PerformClick()
-                                       End If
-                                   Next
-                                   If queue.Count = 0 Then timer.Stop()
+                                   If answered IsNot Nothing AndAlso Not answered.Visible Then
+                                       queue.Dequeue()
+                                       answered = Nothing
+                                   End If
+                                   If queue.Count = 0 Then
+                                       timer.Stop()
+                                       Return
+                                   End If
+                                   Dim kind As String = If(TypeOf queue.Peek() Is String, "DialogForm", "MessageBoxForm")
+                                   If answered Is Nothing Then answered = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = kind)
+                                   If answered Is Nothing Then Return
+                                   If TypeOf queue.Peek() Is DialogResult Then
+                                       If answered.DialogResult = DialogResult.None Then captions.Add(answered.Text)
+                                       answered.DialogResult = CType(queue.Peek(), DialogResult)
+                                       Return
+                                   End If
+                                   Dim name As ComboBox = answered.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+                                   Dim ok As Button = answered.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save" OrElse b.Text.Replace("&", "") = "Open")
+                                   If name IsNot Nothing AndAlso ok IsNot Nothing Then
+                                       name.Text = CStr(queue.Peek())
+                                       ok.PerformClick()
+                                   End If
                                End Sub
         timer.Start()
         Return captions

@@ -1,3 +1,4 @@
+using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.IO;
@@ -88,19 +89,27 @@ namespace ProgramsTests
 			return null;
 		}
 
+		/// <summary>
+		/// Starts the program, changes its design while designing, saves it and quits.
+		/// </summary>
+		static void DesignAndSave(Action<Timer.Form1> change)
+		{
+			using (Timer.Form1 form = new Timer.Form1())
+			{
+				form.Show();
+				Ui.Click(form, "design_Click");
+				change(form);
+				Ui.Click(form, "save_Click");
+				Ui.Click(form, "design_Click");
+			}
+		}
+
 		[Fact]
 		public void SaveWritesTheLayoutToDemoFormXml()
 		{
 			Ui.InTempFolder(delegate
 			{
-				using (Timer.Form1 form = new Timer.Form1())
-				{
-					form.Show();
-					Ui.Click(form, "design_Click");
-					Ui.Field<System.Timers.Timer>(form, "timer1").Interval = 250;
-					Ui.Click(form, "save_Click");
-					Ui.Click(form, "design_Click");
-				}
+				DesignAndSave(form => Ui.Field<System.Timers.Timer>(form, "timer1").Interval = 250);
 				string layout = File.ReadAllText("demo_form.xml");
 				Assert.Contains("name=\"designedPanel\"", layout);
 				Assert.Contains("name=\"label1\"", layout);
@@ -113,15 +122,11 @@ namespace ProgramsTests
 		{
 			Ui.InTempFolder(delegate
 			{
-				using (Timer.Form1 form = new Timer.Form1())
+				DesignAndSave(delegate(Timer.Form1 form)
 				{
-					form.Show();
-					Ui.Click(form, "design_Click");
 					Ui.Field<Label>(form, "label1").ForeColor = Color.Red;
 					Ui.Field<System.Timers.Timer>(form, "timer1").Interval = 250;
-					Ui.Click(form, "save_Click");
-					Ui.Click(form, "design_Click");
-				}
+				});
 				using (Timer.Form1 form = new Timer.Form1())
 				{
 					form.Show();

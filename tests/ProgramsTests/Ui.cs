@@ -82,35 +82,49 @@ namespace ProgramsTests
 		/// <summary>
 		/// Answers the dialogs that the code under test opens next, in order: a DialogResult
 		/// presses that button of a message box, a string types that path into a file dialog and
-		/// presses its Save or Open button; dialogs left unanswered by an earlier call are no longer
-		/// answered. Gives back the captions of the message boxes answered.
+		/// presses its Save or Open button, again until the dialog has gone; dialogs left
+		/// unanswered by an earlier call are no longer answered. Gives back the captions of the
+		/// message boxes answered.
 		/// </summary>
 		public static List<string> Answer(params object[] answers)
 		{
 			List<string> captions = new List<string>();
 			Queue<object> queue = new Queue<object>(answers);
+			Form answered = null;
 			if (answering != null)
 				answering.Stop();
 			System.Windows.Forms.Timer timer = answering = new System.Windows.Forms.Timer();
 			timer.Interval = 50;
 			timer.Tick += delegate
 			{
-				foreach (Form form in new List<Form>(Application.OpenForms.Cast<Form>()))
+				if (answered != null && !answered.Visible)
 				{
-					if (queue.Count > 0 && form.GetType().Name == "MessageBoxForm" && queue.Peek() is DialogResult)
-					{
-						captions.Add(form.Text);
-						form.DialogResult = (DialogResult)queue.Dequeue();
-					}
-					else if (queue.Count > 0 && form.GetType().Name == "DialogForm" && queue.Peek() is string && form.Visible)
-					{
-						ComboBox name = form.Controls.OfType<ComboBox>().First(c => c.GetType() == typeof(ComboBox) && c.DropDownStyle == ComboBoxStyle.DropDown);
-						name.Text = (string)queue.Dequeue();
-						form.Controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "Save" || b.Text.Replace("&", "") == "Open").PerformClick();
-					}
+					queue.Dequeue();
+					answered = null;
 				}
 				if (queue.Count == 0)
+				{
 					timer.Stop();
+					return;
+				}
+				string kind = queue.Peek() is string ? "DialogForm" : "MessageBoxForm";
+				answered = answered ?? Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible && f.GetType().Name == kind);
+				if (answered == null)
+					return;
+				if (queue.Peek() is DialogResult)
+				{
+					if (answered.DialogResult == DialogResult.None)
+						captions.Add(answered.Text);
+					answered.DialogResult = (DialogResult)queue.Peek();
+					return;
+				}
+				ComboBox name = answered.Controls.OfType<ComboBox>().FirstOrDefault(c => c.GetType() == typeof(ComboBox) && c.DropDownStyle == ComboBoxStyle.DropDown);
+				Button ok = answered.Controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == "Save" || b.Text.Replace("&", "") == "Open");
+				if (name != null && ok != null)
+				{
+					name.Text = (string)queue.Peek();
+					ok.PerformClick();
+				}
 			};
 			timer.Start();
 			return captions;
