@@ -93,16 +93,10 @@ namespace Greatis.FormDesigner
 			SyncFrames();
 			if (!running)
 				return;
-			List<Control> targets = new List<Control>();
-			targets.Add(root);
 			foreach (IComponent component in designer.Components())
 			{
-				if (component is Control && component != root)
-					targets.Add((Control)component);
-			}
-			foreach (Control target in targets)
-			{
-				if (hooked.Contains(target))
+				Control target = component as Control;
+				if (target == null || hooked.Contains(target))
 					continue;
 				if (target is Panel && target != root)
 				{
@@ -235,12 +229,20 @@ namespace Greatis.FormDesigner
 				if (control != null)
 				{
 					control.Text = control.Name;
-					container.Controls.Add(control);
-					control.Location = designer.Snap(container.PointToClient(Control.MousePosition));
-					control.BringToFront();
+					PutAt(control, container, Control.MousePosition);
 				}
 			});
 			host.Selection.SetSelectedComponents(new object[] { component });
+		}
+
+		/// <summary>
+		/// Puts the control into the container, in front, at the screen point snapped to the grid.
+		/// </summary>
+		private void PutAt(Control control, Control container, Point screen)
+		{
+			container.Controls.Add(control);
+			control.Location = designer.Snap(container.PointToClient(screen));
+			control.BringToFront();
 		}
 
 		private void BeginDrag(Control[] controls, int handle)
@@ -463,11 +465,7 @@ namespace Greatis.FormDesigner
 				{
 					Control control = component as Control;
 					if (control != null && control.Parent == null)
-					{
-						container.Controls.Add(control);
-						control.Location = designer.Snap(container.PointToClient(at));
-						control.BringToFront();
-					}
+						PutAt(control, container, at);
 				}
 			});
 			if (made.Length > 0)
