@@ -41,6 +41,9 @@ namespace ProgramsTests
 					Assert.Same(Ui.Field<Panel>(form, "designedPanel"), Ui.Field<PropertyGrid>(properties, "propertyGrid").SelectedObject);
 					Assert.True(Ui.Field<Button>(form, "save").Enabled);
 					Assert.False(Ui.Field<Button>(form, "load").Enabled);
+					// A tick already on its way when design starts may still land; after it the
+					// count stands still.
+					Ui.Pump(() => false, 200);
 					string paused = label.Text;
 					Ui.Pump(() => false, 400);
 					Assert.Equal(paused, label.Text);
