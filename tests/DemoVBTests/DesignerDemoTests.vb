@@ -23,8 +23,7 @@ Public Class DesignerDemoTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If designer.DesignedForm IsNot Nothing Then designer.DesignedForm.Dispose()
-        demo.Dispose()
+        DisposeForms()
     End Sub
 
     Private Sub StartDesign()

@@ -107,6 +107,17 @@ Module Ui
     End Function
 
     ''' <summary>
+    ''' Disposes every form still open, the program's tool windows too, and stops answering
+    ''' dialogs: what a test leaves behind.
+    ''' </summary>
+    Public Sub DisposeForms()
+        If answering IsNot Nothing Then answering.Stop()
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            form.Dispose()
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Pumps messages until the condition holds or the time is up; returns the condition.
     ''' </summary>
     Public Function Pump(ByVal until As Func(Of Boolean), Optional ByVal milliseconds As Integer = 3000) As Boolean

@@ -28,9 +28,7 @@ namespace ProgramsTests
 
 		public void Dispose()
 		{
-			if (designer.DesignedForm != null)
-				designer.DesignedForm.Dispose();
-			demo.Dispose();
+			Ui.DisposeForms();
 		}
 
 		void StartDesign()

@@ -27,9 +27,7 @@ namespace ProgramsTests
 
 		public void Dispose()
 		{
-			if (designer.DesignedForm != null)
-				designer.DesignedForm.Dispose();
-			main.Dispose();
+			Ui.DisposeForms();
 		}
 
 		ISelectionService Selection

@@ -11,8 +11,13 @@ namespace ProgramsTests
 	/// <summary>
 	/// 001_Timer: the counter, design mode on the panel, save and load.
 	/// </summary>
-	public class TimerTests
+	public class TimerTests : IDisposable
 	{
+		public void Dispose()
+		{
+			Ui.DisposeForms();
+		}
+
 		[Fact]
 		public void TickCountsUpInTheLabel()
 		{

@@ -131,6 +131,18 @@ namespace ProgramsTests
 		}
 
 		/// <summary>
+		/// Disposes every form still open, the programs' tool windows too, and stops answering
+		/// dialogs: what a test leaves behind.
+		/// </summary>
+		public static void DisposeForms()
+		{
+			if (answering != null)
+				answering.Stop();
+			foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
+				form.Dispose();
+		}
+
+		/// <summary>
 		/// Runs the test in a new empty working folder.
 		/// </summary>
 		public static void InTempFolder(Action test)
