@@ -26,7 +26,7 @@ namespace DragDemo
 			InitializeComponent();
 
 			// Keeps the grid from going blank: whenever it ends up with nothing selected, it falls
-			// back to the designed form.
+			// back to the designed form, when there is one.
 			propertyGrid1.SelectedObjectsChanged += new EventHandler(SelectedObjectsChanged);
 		}
 		
@@ -79,7 +79,7 @@ namespace DragDemo
 
 		/// <summary>
 		/// Nothing selected shows the designed form. Otherwise all selected components are edited
-		/// together and the first one gets focus.
+		/// together and the first one, when it is a control, gets focus.
 		/// </summary>
 		private void SelectionChanged(object sender, EventArgs e)
 		{
