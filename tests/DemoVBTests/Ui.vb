@@ -68,9 +68,11 @@ Module Ui
     ''' presses that button of a message box, a string types that path into a file dialog and
     ''' presses its Save or Open button, again until the dialog has gone; dialogs left
     ''' unanswered by an earlier call are no longer answered. Gives back the captions of the
-    ''' message boxes answered.
+    ''' message boxes answered. Mono's file dialog opens in the Desktop folder and first
+    ''' reports it when it is missing, so the folder is made.
     ''' </summary>
     Public Function Answer(ByVal ParamArray answers As Object()) As List(Of String)
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Dim captions As New List(Of String)
         Dim queue As New Queue(Of Object)(answers)
         Dim answered As Form = Nothing

@@ -84,10 +84,12 @@ namespace ProgramsTests
 		/// presses that button of a message box, a string types that path into a file dialog and
 		/// presses its Save or Open button, again until the dialog has gone; dialogs left
 		/// unanswered by an earlier call are no longer answered. Gives back the captions of the
-		/// message boxes answered.
+		/// message boxes answered. Mono's file dialog opens in the Desktop folder and first
+		/// reports it when it is missing, so the folder is made.
 		/// </summary>
 		public static List<string> Answer(params object[] answers)
 		{
+			System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop));
 			List<string> captions = new List<string>();
 			Queue<object> queue = new Queue<object>(answers);
 			Form answered = null;
