@@ -99,8 +99,7 @@ namespace Greatis.FormDesigner
 					value.Disposed += new EventHandler(DesignedFormDisposed);
 					SiteControl(value);
 				}
-				undo.Clear();
-				redo.Clear();
+				ClearSteps();
 				dirty = false;
 				if (active)
 					surface.Start();
@@ -279,8 +278,6 @@ namespace Greatis.FormDesigner
 				MessageBox.Show(e.Message, "Form layout", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				return;
 			}
-			undo.Clear();
-			redo.Clear();
 			dirty = false;
 			host.OnLoadComplete();
 		}
@@ -346,6 +343,15 @@ namespace Greatis.FormDesigner
 			{
 				EndChange();
 			}
+		}
+
+		/// <summary>
+		/// Empties the undo and redo stacks: a loaded layout starts a new history.
+		/// </summary>
+		internal void ClearSteps()
+		{
+			undo.Clear();
+			redo.Clear();
 		}
 
 		public void Undo()

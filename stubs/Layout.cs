@@ -90,14 +90,15 @@ namespace Greatis.FormDesigner
 
 		/// <summary>
 		/// The properties a layout carries: browsable, writable, not hidden from serialization, and
-		/// convertible to and from text.
+		/// convertible to and from text. A form's ClientSize counts as browsable: under Mono it
+		/// is not, and the form's Size is hidden from serialization.
 		/// </summary>
 		private static List<PropertyDescriptor> Properties(object component)
 		{
 			List<PropertyDescriptor> properties = new List<PropertyDescriptor>();
 			foreach (PropertyDescriptor property in TypeDescriptor.GetProperties(component))
 			{
-				if (!property.IsReadOnly && property.IsBrowsable && property.Name != "Name"
+				if (!property.IsReadOnly && (property.IsBrowsable || property.Name == "ClientSize") && property.Name != "Name"
 					&& property.SerializationVisibility != DesignerSerializationVisibility.Hidden
 					&& property.Converter.CanConvertFrom(typeof(string)))
 					properties.Add(property);
@@ -149,6 +150,10 @@ namespace Greatis.FormDesigner
 				TypeOf(designer, element);
 				names.Add(element.GetAttribute("name"));
 			}
+			// A load starts a new history before it changes anything, so that the change events it
+			// raises find no step to undo or redo.
+			if (designer.Host.Loading)
+				designer.ClearSteps();
 			foreach (IComponent component in designer.Components())
 			{
 				if (component != designer.DesignedForm && component.Site != null && !names.Contains(component.Site.Name))
@@ -191,35 +196,58 @@ namespace Greatis.FormDesigner
 		private static void ApplyControl(Designer designer, XmlElement element, Control control)
 		{
 			ApplyProperties(control, element, true);
-			int index = 0;
+			List<Control> children = new List<Control>();
 			foreach (XmlElement childElement in ComponentElements(element))
-			{
-				Control child = (Control)ApplyComponent(designer, childElement, control);
-				control.Controls.SetChildIndex(child, index++);
-			}
+				children.Insert(0, (Control)ApplyComponent(designer, childElement, control));
+			// Brought to the front last to first, the children stand in the layout's order, whatever
+			// else the control holds (the tray, the handles that each change brings to the front).
+			foreach (Control child in children)
+				child.BringToFront();
 		}
 
 		/// <summary>
-		/// Sets the properties the element gives; with reset, the others go back to their defaults.
+		/// Sets the properties the element gives; with reset, the others first go back to their
+		/// defaults (a value with no reset, such as a control's Size, to a new component's).
 		/// </summary>
-		private static void ApplyProperties(object component, XmlElement element, bool reset)
+		private static void ApplyProperties(IComponent component, XmlElement element, bool reset)
 		{
 			PropertyDescriptorCollection all = TypeDescriptor.GetProperties(component);
 			List<string> given = new List<string>();
 			foreach (XmlNode node in element.ChildNodes)
 			{
+				if (node.Name == PropertyElement)
+					given.Add(((XmlElement)node).GetAttribute("name"));
+			}
+			IComponent fresh = null;
+			foreach (PropertyDescriptor property in reset ? Properties(component) : new List<PropertyDescriptor>())
+			{
+				if (given.Contains(property.Name))
+					continue;
+				if (property.CanResetValue(component))
+					property.ResetValue(component);
+				else if (property.ShouldSerializeValue(component))
+				{
+					fresh = fresh ?? (IComponent)Activator.CreateInstance(component.GetType());
+					property.SetValue(component, property.GetValue(fresh));
+				}
+			}
+			if (fresh != null)
+				fresh.Dispose();
+			foreach (XmlNode node in element.ChildNodes)
+			{
 				PropertyDescriptor property = node.Name == PropertyElement ? all[((XmlElement)node).GetAttribute("name")] : null;
 				if (property == null || property.IsReadOnly)
 					continue;
-				property.SetValue(component, property.Converter.ConvertFromInvariantString(node.InnerText));
-				given.Add(property.Name);
-			}
-			if (!reset)
-				return;
-			foreach (PropertyDescriptor property in Properties(component))
-			{
-				if (!given.Contains(property.Name) && property.CanResetValue(component))
-					property.ResetValue(component);
+				object value = property.Converter.ConvertFromInvariantString(node.InnerText);
+				try
+				{
+					property.SetValue(component, value);
+				}
+				catch (ArgumentException)
+				{
+					// A value that this platform writes but does not take back (under Mono a
+					// ListView's TileSize of 0, 0) stays as it is.
+				}
 			}
 		}
 

@@ -200,6 +200,45 @@ namespace ProgramsTests
 			Assert.Equal(0, designer.RedoCount);
 		}
 
+		[Fact]
+		public void UndoGivesBackADefaultSizeAndTheStackingOrder()
+		{
+			StartDesign();
+			Control button = Place(typeof(Button), 40, 40);
+			Place(typeof(Button), 48, 48);
+			Control label = Place(typeof(Label), 200, 200);
+			Func<string> order = () => string.Join(",", designer.DesignedForm.Controls.Cast<Control>().Where(c => c.Site != null).Select(c => c.Name));
+			string before = order();
+			Ui.LeftClick(designer, button, new Point(3, 3));
+			Ui.Drag(designer, Ui.Handle(button, 4), new Point(3, 3), new Point(3 + 37, 3 + 17));
+			Ui.Drag(designer, label, new Point(3, 3), new Point(43, 3));
+			Ui.Click(demo, "miUndo_Click");
+			Assert.Equal(before, order());
+			Ui.Click(demo, "miUndo_Click");
+			Assert.Equal(new Size(75, 23), button.Size);
+		}
+
+		[Fact]
+		public void AListViewIsPastedUndoneSavedAndOpenedWhileDesigningWithTheFormSizeAndNoUndo()
+		{
+			string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
+			StartDesign();
+			Place(typeof(ListView), 40, 40);
+			Ui.Click(demo, "miCopy_Click");
+			Ui.Click(demo, "miPaste_Click");
+			Ui.Click(demo, "miUndo_Click");
+			Assert.Null(designer.DesignedForm.Controls["listView2"]);
+			TypeDescriptor.GetProperties(designer.DesignedForm)["Size"].SetValue(designer.DesignedForm, new Size(560, 400));
+			Ui.Answer(path);
+			Ui.Click(demo, "miSaveForm_Click");
+			designer.DesignedForm.Size = new Size(640, 480);
+			Ui.Answer(path);
+			Ui.Click(demo, "miOpenForm_Click");
+			Assert.False(Enabled("miUndo"));
+			Assert.IsType<ListView>(designer.DesignedForm.Controls["listView1"]);
+			Assert.Equal(new Size(560, 400), designer.DesignedForm.Size);
+		}
+
 		/// <summary>
 		/// Saves a form with a button through File > Save under the name, opens it again through
 		/// File > Open after a fresh start, and gives back the reopened button.

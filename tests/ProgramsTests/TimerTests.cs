@@ -146,5 +146,29 @@ namespace ProgramsTests
 				}
 			});
 		}
+
+		[Fact]
+		public void LoadAfterARestartPutsAnUndockedLabelAtItsSavedBounds()
+		{
+			Ui.InTempFolder(delegate
+			{
+				DesignAndSave(delegate(Timer.Form1 form)
+				{
+					Label label = Ui.Field<Label>(form, "label1");
+					label.Dock = DockStyle.None;
+					label.Bounds = new Rectangle(56, 48, 356, 192);
+				});
+				using (Timer.Form1 form = new Timer.Form1())
+				{
+					form.Show();
+					// The window's first layout docks the label, as the program builds it; the
+					// layout after Load must leave it where the file puts it.
+					Ui.Pump(() => false, 300);
+					Ui.Click(form, "load_Click");
+					Ui.Pump(() => false, 300);
+					Assert.Equal(new Rectangle(56, 48, 356, 192), Ui.Field<Label>(form, "label1").Bounds);
+				}
+			});
+		}
 	}
 }
