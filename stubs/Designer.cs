@@ -597,12 +597,16 @@ namespace Greatis.FormDesigner
 		}
 
 		/// <summary>
-		/// The nearest control that holds designed controls, from this one up.
+		/// The nearest control that holds designed controls, from this one up. A TabControl holds
+		/// them only on its pages: its selected one, else the container around it.
 		/// </summary>
 		internal Control ContainerOf(Control control)
 		{
 			while (control != null && control != designedForm && !(IsContainer(control) && IsDesigned(control)))
 				control = control.Parent;
+			TabControl tabs = control as TabControl;
+			if (tabs != null)
+				return tabs.SelectedTab ?? ContainerOf(tabs.Parent);
 			return control ?? designedForm;
 		}
 

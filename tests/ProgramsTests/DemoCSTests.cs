@@ -239,6 +239,22 @@ namespace ProgramsTests
 			Assert.Equal(new Size(560, 400), designer.DesignedForm.Size);
 		}
 
+		[Fact]
+		public void AControlPlacedOnATabControlGoesToItsPageElseBesideIt()
+		{
+			StartDesign();
+			TabControl tabs = (TabControl)Place(typeof(TabControl), 40, 40);
+			ToolboxControl toolbox = Ui.Field<ToolboxEx>(demo, "toolbox").ToolboxCtrl;
+			ToolboxItem label = toolbox.GetToolboxItems().Cast<ToolboxItem>().First(i => i.TypeName == typeof(Label).FullName);
+			toolbox.SetSelectedToolboxItem(label);
+			Ui.LeftClick(designer, tabs, new Point(20, 20));
+			Assert.Same(designer.DesignedForm, ((Control)Selection.PrimarySelection).Parent);
+			tabs.TabPages.Add(new TabPage());
+			toolbox.SetSelectedToolboxItem(label);
+			Ui.LeftClick(designer, tabs.SelectedTab, new Point(20, 20));
+			Assert.Same(tabs.SelectedTab, ((Control)Selection.PrimarySelection).Parent);
+		}
+
 		/// <summary>
 		/// Saves a form with a button through File > Save under the name, opens it again through
 		/// File > Open after a fresh start, and gives back the reopened button.

@@ -167,5 +167,14 @@ namespace ProgramsTests
 			Assert.True(Ui.Pump(() => label.Text == "Hello"));
 			Assert.Equal(1, designer.UndoCount);
 		}
+
+		[Fact]
+		public void TextDroppedOnATabControlBecomesALabelBesideIt()
+		{
+			Ui.Click(main, "design_Click");
+			Control tabs = Place(typeof(TabControl).FullName, 16, 16);
+			Drop(tabs, new Point(20, 20), new DataObject(DataFormats.Text, "Hello"));
+			Assert.Same(designer.DesignedForm, Assert.IsType<Label>(Selection.PrimarySelection).Parent);
+		}
 	}
 }
