@@ -42,12 +42,12 @@ namespace Timer
 
 		/// <summary>
 		/// An empty grid selection falls back to the designed form, so the grid is not left blank
-		/// while a designer is attached.
+		/// while a designer with a designed form is attached.
 		/// </summary>
 		private void SelectedObjectsChanged(object sender, EventArgs e)
 		{
 			// check form is selected to change its properties
-			if (propertyGrid.SelectedObjects.Length == 0 && designer != null)
+			if (propertyGrid.SelectedObjects.Length == 0 && designer != null && designer.DesignedForm != null)
 				propertyGrid.SelectedObject = designer.DesignedForm;
 		}
 

@@ -148,6 +148,7 @@ Public Class DesignerDemo
     Private Sub designedForm_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles designedForm.Closing
         EndDesign()
         tbDesign.Enabled = False
+        miDesign.Enabled = False
     End Sub
 
     ''' <summary>

@@ -45,7 +45,7 @@ Partial Public Class PropertyWindow
 	End Sub
 
 	Private Sub propertyGrid_SelectedObjectsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles propertyGrid.SelectedObjectsChanged
-		If propertyGrid.SelectedObjects.Length = 0 And Not vDesigner Is Nothing Then
+		If propertyGrid.SelectedObjects.Length = 0 And Not vDesigner Is Nothing AndAlso Not vDesigner.DesignedForm Is Nothing Then
 			propertyGrid.SelectedObject = vDesigner.DesignedForm
 		End If
 	End Sub

@@ -999,6 +999,7 @@ namespace DemoCS
 			// After the form closes there is nothing left to design, so the toggle stays disabled
 			// until a new form is made or opened.
 			tbDesign.Enabled = false;
+			miDesign.Enabled = false;
 		}
 
 		private void PropertyWindowClosing(object sender, CancelEventArgs e)

@@ -75,7 +75,9 @@ Public Class DesignerDemoTests
         CType(designer.DesignedForm, Form).Close()
         Assert.False(designer.Active OrElse properties.Visible)
         Assert.Null(designer.DesignedForm)
-        Assert.False(Field(Of ToolBarButton)(demo, "tbDesign").Enabled)
+        Assert.False(Field(Of ToolBarButton)(demo, "tbDesign").Enabled OrElse Enabled("miDesign"))
+        CType(properties, PropertyWindow).Designer = designer
+        Assert.Null(Field(Of PropertyGrid)(properties, "propertyGrid").SelectedObject)
     End Sub
 
     <Fact>

@@ -5,6 +5,7 @@ using System.Drawing;
 using System.Drawing.Design;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using DemoCS;
 using Greatis.FormDesigner;
@@ -84,7 +85,9 @@ namespace ProgramsTests
 			((Form)designer.DesignedForm).Close();
 			Assert.False(designer.Active || properties.Visible);
 			Assert.Null(designer.DesignedForm);
-			Assert.False(Ui.Field<ToolBarButton>(demo, "tbDesign").Enabled);
+			Assert.False(Ui.Field<ToolBarButton>(demo, "tbDesign").Enabled || Enabled("miDesign"));
+			properties.GetType().GetProperty("Designer", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(properties, designer, null);
+			Assert.Null(Ui.Field<PropertyGrid>(properties, "propertyGrid").SelectedObject);
 		}
 
 		[Fact]
