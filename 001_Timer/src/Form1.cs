@@ -56,6 +56,7 @@ namespace Timer
 			designer1.DesignedForm = designedPanel;
 			designer1.DesignedComponents = new IComponent[] { timer1 };
 			propertyWindow = new PropertyWindow();
+			propertyWindow.Closing += new CancelEventHandler(propertyWindow_Closing);
 
 			// Save is only possible while design mode is on; Load only when a saved layout exists
 			// in the current directory.
@@ -234,6 +235,15 @@ namespace Timer
 				propertyWindow.Show();
 				designer1.Active = true;
 			}
+		}
+
+		/// <summary>
+		/// Closing the property window only hides it, so the next design session shows it again.
+		/// </summary>
+		private void propertyWindow_Closing(object sender, CancelEventArgs e)
+		{
+			e.Cancel = true;
+			propertyWindow.Hide();
 		}
 
 		/// <summary>

@@ -53,11 +53,14 @@ namespace ProgramsTests
 					Ui.Pump(() => false, 400);
 					Assert.Equal(paused, label.Text);
 
+					properties.Close();
 					Ui.Click(form, "save_Click");
 					Ui.Click(form, "design_Click");
 					Assert.False(properties.Visible);
 					Assert.True(Ui.Field<Button>(form, "load").Enabled);
 					Assert.True(Ui.Pump(() => label.Text != paused));
+					Ui.Click(form, "design_Click");
+					Assert.True(properties.Visible);
 				}
 			});
 		}
