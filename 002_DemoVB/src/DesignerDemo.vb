@@ -207,6 +207,7 @@ Public Class DesignerDemo
             If sf.FileName.ToLower.Contains(".xml") Then
                 Dim xml_writer As XmlWriter = New XmlTextWriter(sf.FileName, Nothing)
                 Designer1.Store(xml_writer)
+                xml_writer.Close()
             Else
                 Designer1.SaveToFile(sf.FileName)
             End If
@@ -279,6 +280,7 @@ Public Class DesignerDemo
                 textReader.XmlResolver = Nothing
                 reader = textReader
                 Designer1.Load(reader)
+                reader.Close()
             Else
                 Designer1.LoadFromFile(openFileDialog1.FileName)
             End If
@@ -384,9 +386,8 @@ Public Class DesignerDemo
     Private Sub miToolBox_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles miToolBox.Click
         If Not Toolbox.Visible Then
             Toolbox.Show()
-            ' For example, a main-window Bottom of 90 and a property-window Bottom of 400 place
-            ' the toolbox at y 490.
-            Toolbox.Location = New Point(0, bounds.bottom + PropertyWindow.Bottom)
+            ' The toolbox goes at screen x 0, just below the property window's bottom edge.
+            Toolbox.Location = New Point(0, PropertyWindow.Bottom)
         Else : Toolbox.Hide()
         End If
     End Sub
@@ -417,6 +418,7 @@ Public Class DesignerDemo
             textReader.XmlResolver = Nothing
             reader = textReader
             Designer1.Load(reader)
+            reader.Close()
             tbDesign.Enabled = True
             miDesign.Enabled = True
             tbSaveForm.Enabled = True
@@ -431,6 +433,7 @@ Public Class DesignerDemo
         If saveFileDialog1.ShowDialog() = DialogResult.OK Then
             Dim writer As XmlWriter = New XmlTextWriter(saveFileDialog1.FileName, Nothing)
             Designer1.Store(writer)
+            writer.Close()
         End If
     End Sub
 

@@ -180,6 +180,7 @@ Public Class DesignerDemoTests
         Answer(path)
         Click(demo, save)
         Assert.False(designer.IsDirty)
+        File.Open(path, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         Click(demo, "miDesign_Click")
         designer.DesignedForm.Dispose()
         Answer(path)
