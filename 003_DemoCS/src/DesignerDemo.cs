@@ -797,6 +797,10 @@ namespace DemoCS
 			// A freshly created delegate still unsubscribes the earlier one, because delegates
 			// compare equal by target and method.
 			selectionService.SelectionChanged -= new EventHandler(SelectionChanged);
+			IComponentChangeService componentService = (IComponentChangeService) designer1.DesignerHost.GetService(typeof(IComponentChangeService));
+			componentService.ComponentAdded-=new ComponentEventHandler(ComponentAdded);
+			componentService.ComponentChanged-=new ComponentChangedEventHandler(ComponentChanged);
+			componentService.ComponentRemoved-=new ComponentEventHandler(ComponentRemoved);
 			designer1.KeyDown -=new KeyEventHandler(DesignedForm_KeyDown);
 			// Additional initialization
 			EnableAlignResize(false);
@@ -1033,9 +1037,8 @@ namespace DemoCS
 			if (!toolbox.Visible)
 			{
 				toolbox.Show();
-				// Offsets by both bottoms. For example, a main window ending at 37 and a property
-				// window ending at 400 put the toolbox top at 437.
-				toolbox.Location = new Point(0, Bounds.Bottom + propertyWindow.Bottom);
+				// The toolbox goes at the screen's left, just below the property window's bottom edge.
+				toolbox.Location = new Point(0, propertyWindow.Bottom);
 			}
 			else toolbox.Hide();
 		}
