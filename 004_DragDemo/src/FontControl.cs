@@ -113,6 +113,7 @@ namespace DragDemo
 		{
 			fonts.Location = new Point(0, fonts.Location.Y);
 			fonts.Size = new Size(this.ClientSize.Width, ClientSize.Height - fonts.Location.Y);
+			base.OnSizeChanged(e);
 		}
 
 		public event EventHandler FontSizeChanged;

@@ -26,13 +26,13 @@ namespace DragDemo
 			InitializeComponent();
 
 			// Keeps the grid from going blank: whenever it ends up with nothing selected, it falls
-			// back to the designed form, when there is one.
+			// back to the designed form, when a designer with one is set.
 			propertyGrid1.SelectedObjectsChanged += new EventHandler(SelectedObjectsChanged);
 		}
 		
 		private void SelectedObjectsChanged(object sender, EventArgs e)
 		{
-			if(propertyGrid1.SelectedObjects.Length == 0 && designer.DesignedForm != null)
+			if(propertyGrid1.SelectedObjects.Length == 0 && designer != null && designer.DesignedForm != null)
 			{
 				propertyGrid1.SelectedObject = designer.DesignedForm;
 			}
