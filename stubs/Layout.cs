@@ -219,18 +219,19 @@ namespace Greatis.FormDesigner
 					given.Add(((XmlElement)node).GetAttribute("name"));
 			}
 			IComponent fresh = null;
-			foreach (PropertyDescriptor property in reset ? Properties(component) : new List<PropertyDescriptor>())
-			{
-				if (given.Contains(property.Name))
-					continue;
-				if (property.CanResetValue(component))
-					property.ResetValue(component);
-				else if (property.ShouldSerializeValue(component))
+			if (reset)
+				foreach (PropertyDescriptor property in Properties(component))
 				{
-					fresh = fresh ?? (IComponent)Activator.CreateInstance(component.GetType());
-					property.SetValue(component, property.GetValue(fresh));
+					if (given.Contains(property.Name))
+						continue;
+					if (property.CanResetValue(component))
+						property.ResetValue(component);
+					else if (property.ShouldSerializeValue(component))
+					{
+						fresh = fresh ?? (IComponent)Activator.CreateInstance(component.GetType());
+						property.SetValue(component, property.GetValue(fresh));
+					}
 				}
-			}
 			if (fresh != null)
 				fresh.Dispose();
 			foreach (XmlNode node in element.ChildNodes)
