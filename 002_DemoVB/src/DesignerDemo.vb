@@ -91,13 +91,13 @@ Public Class DesignerDemo
     End Sub
 
     Private Sub InitToolbox()
-        toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(Button)))
-        toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(ListView)))
-        toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(TreeView)))
-        toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(TextBox)))
-        toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(label)))
-        toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(Panel)))
-        toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(GroupBox)))
+        Toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(Button)))
+        Toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(ListView)))
+        Toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(TreeView)))
+        Toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(TextBox)))
+        Toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(Label)))
+        Toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(Panel)))
+        Toolbox.ToolboxCtrl.AddToolboxItem(New ToolboxItem(GetType(GroupBox)))
     End Sub
 
     Private Sub EnableAlignResize(ByVal enable As Boolean)
@@ -253,7 +253,6 @@ Public Class DesignerDemo
     End Sub
 
     Private Sub OpenDesignedForm()
-        Dim reader As XmlReader
         Dim openFileDialog1 As New OpenFileDialog
         openFileDialog1.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"
         openFileDialog1.FilterIndex = 1
@@ -278,9 +277,8 @@ Public Class DesignerDemo
                 ' With no resolver, external DTDs and entities referenced in the file are not
                 ' fetched while loading. The Open From XML path does the same.
                 textReader.XmlResolver = Nothing
-                reader = textReader
-                Designer1.Load(reader)
-                reader.Close()
+                Designer1.Load(textReader)
+                textReader.Close()
             Else
                 Designer1.LoadFromFile(openFileDialog1.FileName)
             End If
@@ -319,7 +317,7 @@ Public Class DesignerDemo
             Designer1.Align(AlignType.Center)
         ElseIf e.Button Is tbAlignTop Then
             Designer1.Align(AlignType.Top)
-        ElseIf e.Button Is tbAlignleft Then
+        ElseIf e.Button Is tbAlignLeft Then
             Designer1.Align(AlignType.Left)
         ElseIf e.Button Is tbAlignRight Then
             Designer1.Align(AlignType.Right)
@@ -378,7 +376,7 @@ Public Class DesignerDemo
         If Not PropertyWindow.Visible Then
             PropertyWindow.Show()
             ' The window is placed at screen x 0, just below this main window's bounds.
-            PropertyWindow.Location() = New Point(0, bounds.bottom)
+            PropertyWindow.Location = New Point(0, Bounds.Bottom)
         Else : PropertyWindow.Hide()
         End If
     End Sub
@@ -405,7 +403,6 @@ Public Class DesignerDemo
     End Sub
 
     Private Sub miOpenXML_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles miOpenXML.Click
-        Dim reader As XmlReader
         Dim openFileDialog1 As New OpenFileDialog
         openFileDialog1.Filter = "XML Form (*.xml)|*.xml|All files (*.*)|*.*"
         openFileDialog1.FilterIndex = 1
@@ -416,9 +413,8 @@ Public Class DesignerDemo
             End If
             Dim textReader As New XmlTextReader(openFileDialog1.FileName)
             textReader.XmlResolver = Nothing
-            reader = textReader
-            Designer1.Load(reader)
-            reader.Close()
+            Designer1.Load(textReader)
+            textReader.Close()
             tbDesign.Enabled = True
             miDesign.Enabled = True
             tbSaveForm.Enabled = True

@@ -40,7 +40,7 @@ Partial Public Class PropertyWindow
 			' for example, three selected components become a three-element Object array.
 			Dim os As Array = Array.CreateInstance(GetType(Object), ss.SelectionCount)
 			ss.GetSelectedComponents.CopyTo(os, 0)
-			propertyGrid.SelectedObjects = CType(CObj(os), Object())
+			propertyGrid.SelectedObjects = CType(os, Object())
 		End If
 	End Sub
 
