@@ -120,21 +120,20 @@ namespace DragDemo
 			Graphics g = (graph != null) ? graph : Graphics.FromHwnd(this.Handle); 
 
 			FontMeta meta = (FontMeta)Items[index];
-			Font item_Font = new Font(meta.family, fontControl.FontSize, meta.style);
+			Font itemFont = new Font(meta.family, fontControl.FontSize, meta.style);
 			
-			string styleString = FontStyleToString( meta.style );
-			string	item_Name = meta.family.Name + " " + styleString;
-			Brush item_TextColor = new SolidBrush(this.ForeColor);
-            Color bkColor = (index == curSelected) ? Color.LightSteelBlue : this.BackColor; 
-			Brush item_BkgColor = new SolidBrush(bkColor);
+			string itemName = meta.family.Name + " " + FontStyleToString( meta.style );
+			Brush textBrush = new SolidBrush(this.ForeColor);
+            Color backColor = (index == curSelected) ? Color.LightSteelBlue : this.BackColor; 
+			Brush backBrush = new SolidBrush(backColor);
 			Rectangle r = GetItemRectangle(index);
 			
 
-			g.FillRectangle(item_BkgColor, r);
-			g.DrawString(item_Name, item_Font, item_TextColor, r);
-			item_BkgColor.Dispose();
-			item_TextColor.Dispose();
-			item_Font.Dispose();
+			g.FillRectangle(backBrush, r);
+			g.DrawString(itemName, itemFont, textBrush, r);
+			backBrush.Dispose();
+			textBrush.Dispose();
+			itemFont.Dispose();
             // Only the Graphics made here is disposed; a passed-in one belongs to the draw event.
             if (graph == null) g.Dispose();
 		}
@@ -173,9 +172,8 @@ namespace DragDemo
 
 		private int GetItemAt(Point pt)
 		{
-			int itemCount = Items.Count;
 			// Rows above TopIndex are scrolled out of view. The first hit wins, and -1 means none.
-			for (int i = TopIndex; i < itemCount; i++ )
+			for (int i = TopIndex; i < Items.Count; i++ )
 			{
 				Rectangle r = GetItemRectangle(i);
 				if ( r.Contains(pt) )
@@ -228,10 +226,10 @@ namespace DragDemo
 			FontMeta meta = (FontMeta)Items[item];
 			if(meta == null || this.fontControl == null)
 				return this.ItemHeight;
-			Font item_Font = new Font(meta.family, fontControl.FontSize, meta.style);
+			Font itemFont = new Font(meta.family, fontControl.FontSize, meta.style);
 			Graphics gr = Graphics.FromHwnd(Handle);
-			int res = (int)Math.Floor(gr.MeasureString("Q", item_Font).Height);
-			item_Font.Dispose();
+			int res = (int)Math.Floor(gr.MeasureString("Q", itemFont).Height);
+			itemFont.Dispose();
 			gr.Dispose();
 			return res;
 		}

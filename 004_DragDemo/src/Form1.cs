@@ -60,8 +60,7 @@ namespace DragDemo
 				Control c = rootCtrl.GetChildAtPoint(rootCtrl.PointToClient(Control.MousePosition));
 				if(c != null)
 				{
-					Font font = new Font(fdo.family, fdo.size, fdo.style);
-					c.Font = font;
+					c.Font = new Font(fdo.family, fdo.size, fdo.style);
 				}
 			}
 			return new IComponent[0];
